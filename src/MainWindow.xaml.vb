@@ -1,0 +1,111 @@
+Imports Leap
+Imports System.Runtime.InteropServices
+Imports System.Windows
+Imports System.Windows.Controls
+Imports System.Windows.Input
+Imports System.Windows.Ink
+Imports System.Windows.Media
+Imports System.Windows.Media.Animation
+Imports System.Windows.Media.Imaging
+Imports System.Xml.Linq
+
+Partial Public Class MainWindow : Inherits System.Windows.Window
+    Const MOUSEEVENTF_LEFTDOWN As Integer = &H2
+    Const MOUSEEVENTF_MOVE As Integer = &H1
+
+    Private Declare Function SetCursorPos Lib "user32" (ByVal x As Integer, ByVal y As Integer) As Boolean
+    Private Declare Function apimouse_event Lib "user32" Alias "mouse_event" (ByVal dwFlags As Integer, ByVal dx As Integer, ByVal dy As Integer, ByVal cButtons As Integer, ByVal dwExtraInfo As Integer) As Boolean
+
+    Dim leapController As New Leap.Controller
+    Dim touchIndicator As New DrawingAttributes ' Ink.DrawingAttributes
+    Dim touchPoint As StylusPoint
+    Dim xmldoc As XElement
+    Dim strb As New Storyboard
+    Dim myImage As Image
+
+    Dim tx As Double
+    Dim ty As Double
+
+    Dim x As Integer
+    Dim y As Integer
+    Dim windowWidth As Double = 1920
+    Dim windowHeight As Double = 1080
+
+    Private FingersCount As Integer
+
+    Public Sub New()
+        Me.InitializeComponent()
+    End Sub
+
+    Private Sub MainWindow_Loaded(sender As Object, e As RoutedEventArgs) Handles Me.Loaded
+        ' The relative path resolves against the current directory, and a missing or malformed
+        ' file throws here.
+        xmldoc = XElement.Load("forest.xml")
+
+        ' Each 画像名 element's text is a file name under Images/, giving one list entry.
+        For Each el As XElement In xmldoc.Descendants("画像名").[Select](Function(c) c)
+            myImage = New Image()
+            With myImage
+                .Width = 320
+                .Height = 240
+                .Stretch = System.Windows.Media.Stretch.Uniform
+                .Source = New BitmapImage(New Uri("Images/" & el.Value, UriKind.Relative))
+            End With
+            ' The flip starts on hover, not on click.
+            AddHandler myImage.MouseEnter, AddressOf AnimationTargetClick
+
+            Me.ListBox1.Items.Add(myImage)
+        Next
+
+        ' Update runs once for every frame WPF renders.
+        AddHandler CompositionTarget.Rendering, AddressOf Update
+
+        touchIndicator.Width = 20
+        touchIndicator.Height = 20
+        touchIndicator.StylusTip = StylusTip.Ellipse
+    End Sub
+
+    Sub AnimationTargetClick(ByVal mySender As Object, ByVal myArgs As MouseEventArgs)
+        Dim element As Image
+        Dim sb As New Storyboard
+        Dim day As DoubleAnimation
+
+        Dim daystr As DoubleAnimation
+
+        ' A new transform on each hover makes the flip restart from scale 1.
+        Dim strt As New ScaleTransform(1, 1)
+
+        element = mySender
+        ' Centring the origin mirrors the image about its middle instead of its left edge.
+        element.RenderTransformOrigin = New Point(0.5, 0.5)
+        element.RenderTransform = strt
+
+        '１つのStoryBoardでは並列でのアニメーションは不可
+        '縮小アニメーション
+        day = New DoubleAnimation
+        day.Duration = TimeSpan.FromMilliseconds(300)
+        day.From = New Double?(1)
+        ' Scale 1 to -1 passes through 0, so the image narrows to nothing and then shows mirrored.
+        day.To = New Double?(-1)
+
+        sb.Children.Add(day)
+        ' This path only resolves while RenderTransform holds a ScaleTransform.
+        Storyboard.SetTargetProperty(day, New PropertyPath("RenderTransform.ScaleX"))
+        Storyboard.SetTarget(day, element)
+
+
+        '拡大アニメーション
+
+        daystr = New DoubleAnimation
+        daystr.Duration = TimeSpan.FromMilliseconds(1000)
+        daystr.From = New Double?(-1)
+        daystr.To = New Double?(1)
+
+        sb.Children.Add(daystr)
+        Storyboard.SetTargetProperty(daystr, New PropertyPath("RenderTransform.ScaleX"))
+        Storyboard.SetTarget(daystr, element)
+
+        sb.Begin()
+    End Sub
+
+End Class
