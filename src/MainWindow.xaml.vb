@@ -108,4 +108,29 @@ Partial Public Class MainWindow : Inherits System.Windows.Window
         sb.Begin()
     End Sub
 
+    Sub Update(ByVal sender As Object, ByVal e As EventArgs)
+        Dim frame As Leap.Frame = leapController.Frame()
+
+        paintCanvas.Strokes.Clear()
+        FingersCount = frame.Fingers.Count
+
+        For Each finger As Finger In frame.Fingers
+            Dim tip As Leap.Vector = frame.InteractionBox.NormalizePoint(finger.TipPosition)
+            ' The Leap's y grows upwards, the window's downwards.
+            tx = tip.x * windowWidth
+            ty = windowHeight - tip.y * windowHeight
+
+            touchPoint = New StylusPoint(tx, ty)
+            paintCanvas.Strokes.Add(New Stroke(New StylusPointCollection(New StylusPoint() {touchPoint}), touchIndicator))
+
+            ' One finger moves the cursor; the move makes the image under it flip.
+            If FingersCount = 1 Then
+                x = CInt(tx)
+                y = CInt(ty)
+                SetCursorPos(x, y)
+                apimouse_event(MOUSEEVENTF_MOVE, 0, 0, 0, 0)
+            End If
+        Next
+    End Sub
+
 End Class
