@@ -98,6 +98,8 @@ Partial Public Class MainWindow : Inherits System.Windows.Window
 
         daystr = New DoubleAnimation
         daystr.Duration = TimeSpan.FromMilliseconds(1000)
+        ' The expand starts when the shrink ends, so the two run one after the other.
+        daystr.BeginTime = TimeSpan.FromMilliseconds(300)
         daystr.From = New Double?(-1)
         daystr.To = New Double?(1)
 
