@@ -43,7 +43,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Window
         xmldoc = XElement.Load("forest.xml")
 
         ' Each 画像名 element's text is a file name under Images/, giving one list entry.
-        For Each el As XElement In xmldoc.Descendants("画像名").[Select](Function(c) c)
+        For Each el As XElement In xmldoc.Descendants("画像名")
             myImage = New Image()
             With myImage
                 .Width = 320
