@@ -84,9 +84,9 @@ Partial Public Class MainWindow : Inherits System.Windows.Window
         '縮小アニメーション
         day = New DoubleAnimation
         day.Duration = TimeSpan.FromMilliseconds(300)
-        day.From = New Double?(1)
+        day.From = 1
         ' Scale 1 to -1 passes through 0, so the image narrows to nothing and then shows mirrored.
-        day.To = New Double?(-1)
+        day.To = -1
 
         sb.Children.Add(day)
         ' This path only resolves while RenderTransform holds a ScaleTransform.
@@ -100,8 +100,8 @@ Partial Public Class MainWindow : Inherits System.Windows.Window
         daystr.Duration = TimeSpan.FromMilliseconds(1000)
         ' The expand starts when the shrink ends, so the two run one after the other.
         daystr.BeginTime = TimeSpan.FromMilliseconds(300)
-        daystr.From = New Double?(-1)
-        daystr.To = New Double?(1)
+        daystr.From = -1
+        daystr.To = 1
 
         sb.Children.Add(daystr)
         Storyboard.SetTargetProperty(daystr, New PropertyPath("RenderTransform.ScaleX"))
