@@ -52,7 +52,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Window
                 .Source = New BitmapImage(New Uri("Images/" & el.Value, UriKind.Relative))
             End With
             ' The flip starts on hover, not on click.
-            AddHandler myImage.MouseEnter, AddressOf AnimationTargetClick
+            AddHandler myImage.MouseEnter, AddressOf AnimationTargetMouseEnter
 
             Me.ListBox1.Items.Add(myImage)
         Next
@@ -65,7 +65,7 @@ Partial Public Class MainWindow : Inherits System.Windows.Window
         touchIndicator.StylusTip = StylusTip.Ellipse
     End Sub
 
-    Sub AnimationTargetClick(ByVal mySender As Object, ByVal myArgs As MouseEventArgs)
+    Sub AnimationTargetMouseEnter(ByVal mySender As Object, ByVal myArgs As MouseEventArgs)
         Dim element As Image
         Dim sb As New Storyboard
         Dim day As DoubleAnimation
